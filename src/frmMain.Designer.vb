@@ -232,6 +232,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.lbUsed)
         Me.Controls.Add(Me.lbElapse)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.Menu = Me.MainMenu1
         Me.Text = "Call Usage"
 

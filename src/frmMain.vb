@@ -276,6 +276,12 @@ Public Class frmMain
         ProcessKeyDown(e)
     End Sub
 
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        ' The arrows that ProcessKeyDown uses reach KeyDown (KeyPreview) instead of moving the focus.
+        If keyData = Keys.Up Or keyData = Keys.Down Or keyData = Keys.Left Then Return False
+        Return MyBase.ProcessDialogKey(keyData)
+    End Function
+
     Private Sub ProcessKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyValue
             Case 200, 13 'Enter

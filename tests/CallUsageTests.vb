@@ -147,4 +147,18 @@ Public Class CallUsageTests
         Assert.Equal("Error: Please check the From and To date.", f.lbUsed.Text)
     End Sub
 
+    <Fact>
+    Public Sub KeysInTheMainWindowCalculateAndOpenTheLists()
+        WriteLog(sDay)
+        Dim f As frmMain = NewMain(0)
+        PressKey(f.chkMissed, Keys.Enter)
+        Assert.StartsWith("Used 5:20 minute(s) from 4 out call(s)", f.lbUsed.Text)
+        Dim sTitles As New List(Of String)
+        OnList(Sub(l) sTitles.Add(l.Text))
+        PressKey(f.chkMissed, Keys.Down)
+        OnList(Sub(l) sTitles.Add(l.Text))
+        PressKey(f.chkMissed, Keys.Up)
+        Assert.Equal({"Call Usage", "Call History"}, sTitles)
+    End Sub
+
 End Class
