@@ -161,4 +161,147 @@ Public Class CallUsageTests
         Assert.Equal({"Call Usage", "Call History"}, sTitles)
     End Sub
 
+    <Fact>
+    Public Sub PlansBillOutgoingCallsByTheirRules()
+        WriteLog(sDay)
+        Dim f As frmMain = NewMain(0)
+        Dim sUsed As New List(Of String)
+        For iPlan As Integer = 0 To 3
+            f.cbbPlan.SelectedIndex = iPlan
+            f.mnuRecalculate.PerformClick()
+            sUsed.Add(f.lbUsed.Text.Split(LF)(0))
+        Next
+        Assert.Equal({"Used 5:20 minute(s) from 4 out call(s) in 1 day(s) with 0 day(s) to go.",
+                      "Used 3:20 minute(s) from 4 out call(s) in 1 day(s) with 0 day(s) to go.",
+                      "Used 6:20 minute(s) from 4 out call(s) in 1 day(s) with 0 day(s) to go.",
+                      "Used 7:00 minute(s) from 4 out call(s) in 1 day(s) with 0 day(s) to go."}, sUsed)
+
+        ' "DTAC - My": the fourth local call of the day is free for 120 of its 200 seconds.
+        f.cbbPlan.SelectedIndex = 1
+        f.mnuRecalculate.PerformClick()
+        Assert.Equal({"Not include 2:00 minute(s) from 1 free call(s)", "You've made 4 call(s) today"}, f.lbUsed.Text.Split(LF).Skip(1))
+
+        ' Incoming and missed calls add their raw 45 and 7 seconds once ticked.
+        f.chkIncoming.Checked = True
+        f.chkMissed.Checked = True
+        f.mnuRecalculate.PerformClick()
+        Assert.StartsWith("Used 4:12 minute(s) from 4 out call(s)", f.lbUsed.Text)
+
+        ' An international fourth call is not free, and three local calls announce the next free one.
+        sDay(0) = CallLine(0, 12, 200, "Outgoing", "00812345678")
+        WriteLog(sDay)
+        f.mnuRecalculate.PerformClick()
+        Assert.Equal({"Used 6:12 minute(s) from 4 out call(s) in 1 day(s) with 0 day(s) to go.",
+                      "Not include 0:00 minute(s) from 0 free call(s)", "You've made 3 call(s) today",
+                      "The next call will be *FREE* for 2 minutes !!!"}, f.lbUsed.Text.Split(LF))
+    End Sub
+
+    <Fact>
+    Public Sub CallUsageListsTheRangeNewestFirstWithFreeCalls()
+        WriteLog(sDay)
+        Dim f As frmMain = NewMain(1)
+        f.chkIncoming.Checked = True
+        Dim sRows As List(Of String) = Nothing
+        OnList(Sub(l) sRows = Rows(l))
+        f.mnuCallUsage.PerformClick()
+        Assert.Equal({Format(Today.AddHours(12), "d/M H:mm") & "|Chris|F|3:20|081-234-5678|m",
+                      Format(Today.AddHours(11), "d/M H:mm") & "|Ann|I|0:45|0899999999|m",
+                      Format(Today.AddHours(10), "d/M H:mm") & "|0812345678|O|0:50|0812345678|m",
+                      Format(Today.AddHours(8), "d/M H:mm") & "|0812345678|O|0:40|0812345678|m",
+                      Format(Today.AddHours(7), "d/M H:mm") & "|0812345678|O|0:20|0812345678|m"}, sRows)
+    End Sub
+
+    <Fact>
+    Public Sub CallHistoryListsEachCallerOnceUpTo18()
+        WriteLog(Enumerable.Range(0, 40).Select(Function(i) CallLine(0, 0, 60, "Incoming", CStr(812345600 + i \ 2), If(i = 2, "Bo", ""))))
+        Dim f As frmMain = NewMain(0)
+        Dim sRows As List(Of String) = Nothing
+        OnList(Sub(l) sRows = Rows(l))
+        f.mnuCallHistory.PerformClick()
+        Assert.Equal(18, sRows.Count)
+        Assert.Equal({"812345600", "Bo", "812345601", "812345602"}, sRows.Take(4).Select(Function(r) r.Split("|"c)(1)))
+        Assert.EndsWith("|812345616|m", sRows(17))
+    End Sub
+
+    <Fact>
+    Public Sub ListKeysCallCopyAndClose()
+        WriteLog(sDay)
+        Dim f As frmMain = NewMain(0)
+        Dim zOut As New IO.StringWriter
+        Dim bClosedByLeft As Boolean
+        Console.SetOut(zOut)
+        OnList(Sub(l)
+                   l.lvCallList.Items(0).Focused = True
+                   PressKey(l.lvCallList, Keys.Enter)
+                   zAnswer = DialogResult.No
+                   l.lvCallList.Items(2).Focused = True
+                   PressKey(l.lvCallList, Keys.Enter)
+                   l.lvCallList.Items(0).Focused = True
+                   PressKey(l.lvCallList, Keys.Right)
+                   PressKey(l.lvCallList, Keys.Left)
+                   bClosedByLeft = Not l.Visible
+               End Sub)
+        f.mnuCallUsage.PerformClick()
+        Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
+        Assert.Equal({"Make A Call|Call ""Chris""" & LF & "at 081-234-5678 (m) ?", "Make A Call|Call ""0812345678"" ?"}, sBoxes)
+        Assert.Equal("MakeCall: 081-234-5678 (Chris)", zOut.ToString().Trim())
+        Assert.Equal("Chris", Clipboard.GetText())
+        Assert.True(bClosedByLeft)
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesTheListedRows()
+        WriteLog(sDay)
+        Dim f As frmMain = NewMain(0)
+        OnList(Sub(l) l.mnuExport.PerformClick())
+        f.mnuCallUsage.PerformClick()
+        Assert.Equal({"Call Usage|Exported to \CallUsage.csv"}, sBoxes)
+        Assert.Equal({"Date/Time,Name/Number,Call Type,Duration,Number,Number Type",
+                      Format(Today.AddHours(12), "d/M H:mm") & ",Chris,O,3:20,081-234-5678,m",
+                      Format(Today.AddHours(10), "d/M H:mm") & ",0812345678,O,0:50,0812345678,m",
+                      Format(Today.AddHours(8), "d/M H:mm") & ",0812345678,O,0:40,0812345678,m",
+                      Format(Today.AddHours(7), "d/M H:mm") & ",0812345678,O,0:20,0812345678,m"}, IO.File.ReadAllLines("\CallUsage.csv"))
+    End Sub
+
+    <Fact>
+    Public Sub InfoAndAboutShowTheirMessages()
+        Dim f As New frmMain
+        f.btnInfo.PerformClick()
+        f.mnuAbout.PerformClick()
+        Assert.Equal({"Call Usage|DTAC - Happy => 30 Seconds Minimum" & LF & LF & "DTAC - My => 30 Seconds Minimum, Call 3 Free 1" & LF & LF & "DTAC - ZAD => 60 Seconds Minimum" & LF & LF & "GSM => 60 Seconds Round-up",
+                      "About|Call Usage" & LF & "Version 0.7.1 Beta" & LF & "22 March 2005" & LF & "by mw"}, sBoxes)
+    End Sub
+
+    <Fact>
+    Public Sub ListActivatedAfterALogChangeRebuildsAndMainRecounts()
+        WriteLog(sDay.Skip(1))
+        Dim f As frmMain = NewMain(0)
+        f.btnCalculate.PerformClick()
+        Assert.StartsWith("Used 2:00 minute(s) from 3 out call(s)", f.lbUsed.Text)
+        Dim iRows As Integer
+        OnList(Sub(l)
+                   WriteLog(sDay)
+                   GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(l, New Object() {EventArgs.Empty})
+                   iRows = l.lvCallList.Items.Count
+               End Sub)
+        f.mnuCallUsage.PerformClick()
+        Assert.Equal(4, iRows)
+        f.btnCalculate.PerformClick()
+        Assert.StartsWith("Used 5:20 minute(s) from 4 out call(s)", f.lbUsed.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Module1Rules()
+        Assert.Equal({"2:05", "1:00", "0:00"}, {SecToMin(125), SecToMin(60), SecToMin(0)})
+        ' Nine characters of any kind, else 9 to 12 digits not starting with 00.
+        Assert.Equal({True, True, False, False, True, False},
+                     {IsLocalNumber("+66-12345"), IsLocalNumber("(081) 234-5678"), IsLocalNumber("0081234567"),
+                      IsLocalNumber("12345678"), IsLocalNumber("123456789012"), IsLocalNumber("1234567890123")})
+        WriteLog(sDay)
+        Assert.Equal({True, False}, {CallLogChanged(), CallLogChanged()})
+        ' Same count, newer first call.
+        sDay(0) = CallLine(0, 13, 200, "Outgoing", "0812345678")
+        WriteLog(sDay)
+        Assert.True(CallLogChanged())
+    End Sub
 End Class
