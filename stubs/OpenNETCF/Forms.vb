@@ -1,19 +1,14 @@
 ' Stand-in for OpenNETCF.Windows.Forms: the phone's controls built on the desktop's System.Windows.Forms.
 Namespace OpenNETCF.Windows.Forms
+    ' Same value as the desktop's DateTimePickerFormat.Short.
     Public Enum DateTimePickerFormat
-        [Long] = 1
         [Short] = 2
-        Time = 4
-        Custom = 8
     End Enum
 
     Public Class DateTimePicker
         Inherits System.Windows.Forms.DateTimePicker
 
-        Public Shadows Property Format() As DateTimePickerFormat
-            Get
-                Return CType(MyBase.Format, DateTimePickerFormat)
-            End Get
+        Public Shadows WriteOnly Property Format() As DateTimePickerFormat
             Set(ByVal value As DateTimePickerFormat)
                 MyBase.Format = CType(value, System.Windows.Forms.DateTimePickerFormat)
             End Set

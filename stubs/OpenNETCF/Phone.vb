@@ -1,8 +1,6 @@
 ' Stand-in for the phone's call log and dialler (OpenNETCF.Phone). The call log is a CSV file named by
 ' the environment variable CALLLOG, else calllog.csv in the current folder; one call a line, newest
 ' first: start time, end time (UTC, ISO 8601), call type, number, name, name type. No file is an empty log.
-Imports System.Globalization
-
 Namespace OpenNETCF.Phone
     Public Enum CallType
         Missed = 0
@@ -43,7 +41,7 @@ Namespace OpenNETCF.Phone
         End Sub
 
         Private Shared Function ParseTime(ByVal sValue As String) As DateTime
-            Return DateTime.Parse(sValue.Trim(), CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
+            Return DateTime.Parse(sValue.Trim(), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.AssumeUniversal Or Globalization.DateTimeStyles.AdjustToUniversal)
         End Function
 
         Public ReadOnly Property Count() As Integer
