@@ -12,7 +12,8 @@ Public Class CallUsageTests
     Private ReadOnly tLists As New List(Of Timer)
     Private zAnswer As DialogResult = DialogResult.Yes
 
-    ' Outgoing local calls today of 20, 40, 50 and 200 seconds, an incoming and a missed one; newest first.
+    ' Newest first: local outgoing calls today of 20, 40, 50 and 200 seconds, an incoming and a missed
+    ' one, and an outgoing call yesterday. The settings start at today for From and To, plan 0.
     Private ReadOnly sDay() As String = {
         CallLine(0, 12, 200, "Outgoing", "081-234-5678", "Chris"),
         CallLine(0, 11, 45, "Incoming", "0899999999", "Ann"),
@@ -57,14 +58,6 @@ Public Class CallUsageTests
     Private Sub WriteLog(ByVal sCalls As IEnumerable(Of String))
         IO.File.WriteAllLines(sLogFile, sCalls)
     End Sub
-
-    Private Shared Function NewMain(ByVal iPlan As Integer, Optional ByVal iFrom As Integer = 0, Optional ByVal iTo As Integer = 0) As frmMain
-        Dim f As New frmMain
-        f.cbbPlan.SelectedIndex = iPlan
-        f.dtStartDate.Value = Today.AddDays(iFrom)
-        f.dtEndDate.Value = Today.AddDays(iTo)
-        Return f
-    End Function
 
     ' Sends a key as the message loop does: a WM_KEYDOWN to PreProcessMessage, then to the control's WndProc.
     Private Shared Sub PressKey(ByVal c As Control, ByVal k As Keys)
@@ -123,7 +116,7 @@ Public Class CallUsageTests
     Public Sub CalculateCountsTheRangeChecksDatesAndSkipsAnUnchangedLog()
         WriteLog({CallLine(0, 9, 10, "Outgoing", "0812345678"), CallLine(0, 8, 185, "Outgoing", "0812345678"),
                   CallLine(-1, 8, 25, "Outgoing", "0812345678"), CallLine(-3, 8, 100, "Outgoing", "0812345678")})
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         f.btnCalculate.PerformClick()
         Assert.Equal("Used 3:35 minute(s) from 2 out call(s) in 1 day(s) with 0 day(s) to go.", f.lbUsed.Text)
 
@@ -150,7 +143,7 @@ Public Class CallUsageTests
     <Fact>
     Public Sub KeysInTheMainWindowCalculateAndOpenTheLists()
         WriteLog(sDay)
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         PressKey(f.chkMissed, Keys.Enter)
         Assert.StartsWith("Used 5:20 minute(s) from 4 out call(s)", f.lbUsed.Text)
         Dim sTitles As New List(Of String)
@@ -164,7 +157,7 @@ Public Class CallUsageTests
     <Fact>
     Public Sub PlansBillOutgoingCallsByTheirRules()
         WriteLog(sDay)
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         Dim sUsed As New List(Of String)
         For iPlan As Integer = 0 To 3
             f.cbbPlan.SelectedIndex = iPlan
@@ -199,7 +192,8 @@ Public Class CallUsageTests
     <Fact>
     Public Sub CallUsageListsTheRangeNewestFirstWithFreeCalls()
         WriteLog(sDay)
-        Dim f As frmMain = NewMain(1)
+        Dim f As New frmMain
+        f.cbbPlan.SelectedIndex = 1
         f.chkIncoming.Checked = True
         Dim sRows As List(Of String) = Nothing
         OnList(Sub(l) sRows = Rows(l))
@@ -214,7 +208,7 @@ Public Class CallUsageTests
     <Fact>
     Public Sub CallHistoryListsEachCallerOnceUpTo18()
         WriteLog(Enumerable.Range(0, 40).Select(Function(i) CallLine(0, 0, 60, "Incoming", CStr(812345600 + i \ 2), If(i = 2, "Bo", ""))))
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         Dim sRows As List(Of String) = Nothing
         OnList(Sub(l) sRows = Rows(l))
         f.mnuCallHistory.PerformClick()
@@ -226,8 +220,9 @@ Public Class CallUsageTests
     <Fact>
     Public Sub ListKeysCallCopyAndClose()
         WriteLog(sDay)
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         Dim zOut As New IO.StringWriter
+        Dim zStdOut As IO.TextWriter = Console.Out
         Dim bClosedByLeft As Boolean
         Console.SetOut(zOut)
         OnList(Sub(l)
@@ -242,7 +237,7 @@ Public Class CallUsageTests
                    bClosedByLeft = Not l.Visible
                End Sub)
         f.mnuCallUsage.PerformClick()
-        Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
+        Console.SetOut(zStdOut)
         Assert.Equal({"Make A Call|Call ""Chris""" & LF & "at 081-234-5678 (m) ?", "Make A Call|Call ""0812345678"" ?"}, sBoxes)
         Assert.Equal("MakeCall: 081-234-5678 (Chris)", zOut.ToString().Trim())
         Assert.Equal("Chris", Clipboard.GetText())
@@ -252,7 +247,7 @@ Public Class CallUsageTests
     <Fact>
     Public Sub ExportWritesTheListedRows()
         WriteLog(sDay)
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         OnList(Sub(l) l.mnuExport.PerformClick())
         f.mnuCallUsage.PerformClick()
         Assert.Equal({"Call Usage|Exported to \CallUsage.csv"}, sBoxes)
@@ -275,7 +270,7 @@ Public Class CallUsageTests
     <Fact>
     Public Sub ListActivatedAfterALogChangeRebuildsAndMainRecounts()
         WriteLog(sDay.Skip(1))
-        Dim f As frmMain = NewMain(0)
+        Dim f As New frmMain
         f.btnCalculate.PerformClick()
         Assert.StartsWith("Used 2:00 minute(s) from 3 out call(s)", f.lbUsed.Text)
         Dim iRows As Integer
@@ -292,7 +287,7 @@ Public Class CallUsageTests
 
     <Fact>
     Public Sub Module1Rules()
-        Assert.Equal({"2:05", "1:00", "0:00"}, {SecToMin(125), SecToMin(60), SecToMin(0)})
+        Assert.Equal({"2:05", "12:34"}, {SecToMin(125), SecToMin(754)})
         ' Nine characters of any kind, else 9 to 12 digits not starting with 00.
         Assert.Equal({True, True, False, False, True, False},
                      {IsLocalNumber("+66-12345"), IsLocalNumber("(081) 234-5678"), IsLocalNumber("0081234567"),
