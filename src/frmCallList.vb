@@ -282,6 +282,7 @@ Public Class frmCallList
         Dim iRow As Integer
         Dim iCol As Integer
         Dim sLine As String
+        Dim sField As String
         Dim file As System.IO.StreamWriter
 
         ' Each export overwrites the file and uses the system default encoding.
@@ -296,7 +297,10 @@ Public Class frmCallList
             ' Every column is written, zero-width ones included, in the same order as the heading
             ' line.
             For iCol = 0 To lvCallList.Columns.Count - 1
-                sLine = sLine & "," & lvCallList.Items.Item(iRow).SubItems.Item(iCol).Text
+                sField = lvCallList.Items.Item(iRow).SubItems.Item(iCol).Text
+                ' A field holding a comma, a quote or a line break is quoted, its quotes doubled.
+                If sField.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then sField = """" & Replace(sField, """", """""") & """"
+                sLine = sLine & "," & sField
             Next iCol
             sLine = Mid(sLine, 2)   ' *** Chop off th efirst comma
             file.WriteLine(sLine)
