@@ -122,7 +122,8 @@ Public Class frmMain
                 sCall = sCall & DateDiff(DateInterval.Day, DateValue(dtStartDate.Value), Today) + 1 & " day(s) with " & DateDiff(DateInterval.Day, Today, DateValue(dtEndDate.Value)) & " day(s) to go."
             Else
                 ' For a past range, the day count runs only up to the date of the last outgoing
-                ' call.
+                ' call, or to the To date when no outgoing call was counted.
+                If dShow = Nothing Then dShow = DateValue(dtEndDate.Value)
                 sCall = sCall & DateDiff(DateInterval.Day, DateValue(dtStartDate.Value), dShow) + 1 & " day(s)."
             End If
 
