@@ -213,28 +213,34 @@ Public Class frmMain
 
     Private Sub SaveRegistry()
         Dim oReg As New Registry
+        Dim oKey = CurrentUser.CreateSubKey("Software\CallUsage")
         ' Each value is stored as a string. ReadRegistry converts it back and falls back to its
         ' defaults when a value is missing.
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("CalOnStart", Format(chkCalOnStart.Checked))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("StartDate", Format(DateValue(dtStartDate.Value)))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("EndDate", Format(DateValue(dtEndDate.Value)))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("Outgoing", Format(chkOutgoing.Checked))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("Incoming", Format(chkIncoming.Checked))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("Missing", Format(chkMissed.Checked))
-        CurrentUser.CreateSubKey("Software\CallUsage").SetValue("Plan", Format(cbbPlan.SelectedIndex))
+        oKey.SetValue("CalOnStart", Format(chkCalOnStart.Checked))
+        oKey.SetValue("StartDate", Format(DateValue(dtStartDate.Value)))
+        oKey.SetValue("EndDate", Format(DateValue(dtEndDate.Value)))
+        oKey.SetValue("Outgoing", Format(chkOutgoing.Checked))
+        oKey.SetValue("Incoming", Format(chkIncoming.Checked))
+        oKey.SetValue("Missing", Format(chkMissed.Checked))
+        oKey.SetValue("Plan", Format(cbbPlan.SelectedIndex))
+        oKey.Close()
         oReg = Nothing
     End Sub
 
     Private Sub ReadRegistry()
         Dim oReg As New Registry
-        chkCalOnStart.Checked = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("CalOnStart", False), Boolean)
-        dtStartDate.Value = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("StartDate", Today), DateTime)
-        dtEndDate.Value = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("EndDate", Today), DateTime)
-        chkOutgoing.Checked = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("Outgoing", True), Boolean)
-        chkIncoming.Checked = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("Incoming", False), Boolean)
-        chkMissed.Checked = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("Missing", False), Boolean)
-        cbbPlan.SelectedIndex = CType(CurrentUser.CreateSubKey("Software\CallUsage").GetValue("Plan", "0"), Integer)
-        sDeviceName = CType(LocalMachine.CreateSubKey("Platform").GetValue("Name", ""), String)
+        Dim oKey = CurrentUser.CreateSubKey("Software\CallUsage")
+        chkCalOnStart.Checked = CType(oKey.GetValue("CalOnStart", False), Boolean)
+        dtStartDate.Value = CType(oKey.GetValue("StartDate", Today), DateTime)
+        dtEndDate.Value = CType(oKey.GetValue("EndDate", Today), DateTime)
+        chkOutgoing.Checked = CType(oKey.GetValue("Outgoing", True), Boolean)
+        chkIncoming.Checked = CType(oKey.GetValue("Incoming", False), Boolean)
+        chkMissed.Checked = CType(oKey.GetValue("Missing", False), Boolean)
+        cbbPlan.SelectedIndex = CType(oKey.GetValue("Plan", "0"), Integer)
+        oKey.Close()
+        oKey = LocalMachine.CreateSubKey("Platform")
+        sDeviceName = CType(oKey.GetValue("Name", ""), String)
+        oKey.Close()
         oReg = Nothing
     End Sub
 
