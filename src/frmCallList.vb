@@ -111,7 +111,7 @@ Public Class frmCallList
 
     Private Sub ShowUsageList()
         Dim i As Integer
-        Dim iCount As Integer
+        Dim iCallType As Integer
 
         Dim zTime As DateTime
         Dim zDate As DateTime
@@ -147,11 +147,11 @@ Public Class frmCallList
 
             If zDate <= zTo Then
                 If zDate >= zFrom Then
-                    iCount = zCallLog.Item(i).CallType
+                    iCallType = zCallLog.Item(i).CallType
 
-                    If (iCount = CallType.Outgoing And zOutgoing) Or _
-                       (iCount = CallType.Incoming And zIncoming) Or _
-                       (iCount = CallType.Missed And zMissing) Then
+                    If (iCallType = CallType.Outgoing And zOutgoing) Or _
+                       (iCallType = CallType.Incoming And zIncoming) Or _
+                       (iCallType = CallType.Missed And zMissing) Then
 
                         Dim lvlRcd As ListViewItem = New ListViewItem
 
@@ -166,7 +166,7 @@ Public Class frmCallList
                         ' listed calls update it.
                         If zPrevDate <> zDate Then iTodayCount = 0
 
-                        Select Case iCount
+                        Select Case iCallType
                             Case CallType.Outgoing
 
                                 ' Only under iPlanIndex 1 are local outgoing calls with positive
@@ -226,19 +226,19 @@ Public Class frmCallList
                 Dim sName As String = lvCallList.FocusedItem.SubItems.Item(1).Text
                 Dim sNumber As String = lvCallList.FocusedItem.SubItems.Item(4).Text
                 Dim sNumberType As String = Trim(lvCallList.FocusedItem.SubItems.Item(5).Text)
-                Dim sTmp As String
+                Dim sPrompt As String
                 If sNumberType <> "" Then
                     sNumberType = " (" & sNumberType & ")"
                 End If
                 ' Column 1 equals the number when the call had no name, so the prompt shows it
                 ' only once.
                 If sName <> sNumber Then
-                    sTmp = "Call """ & sName & """" & vbLf & "at " & sNumber & sNumberType & " ?"
+                    sPrompt = "Call """ & sName & """" & vbLf & "at " & sNumber & sNumberType & " ?"
                 Else
-                    sTmp = "Call """ & sNumber & """ ?"
+                    sPrompt = "Call """ & sNumber & """ ?"
                 End If
                 If MsgBoxResult.Yes = _
-                    MsgBox(sTmp, MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Make A Call") Then
+                    MsgBox(sPrompt, MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Make A Call") Then
                     OpenNETCF.Phone.Phone.MakeCall(sNumber, False, sName)
                 End If
 
@@ -302,7 +302,7 @@ Public Class frmCallList
                 If sField.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then sField = """" & Replace(sField, """", """""") & """"
                 sLine = sLine & "," & sField
             Next iCol
-            sLine = Mid(sLine, 2)   ' *** Chop off th efirst comma
+            sLine = Mid(sLine, 2)   ' *** Chop off the first comma
             file.WriteLine(sLine)
         Next iRow
 

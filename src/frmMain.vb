@@ -58,7 +58,7 @@ Public Class frmMain
 
             Dim clog As New CallLog
             Dim sCall As String
-            Dim sDur As Integer = 0
+            Dim nDur As Integer = 0
 
             iCallCount = 0
             iFreeCount = 0
@@ -92,7 +92,7 @@ Public Class frmMain
                     nCallType = CType(clog.Item(i).CallType, Integer)
                     If nCallType = 2 And chkOutgoing.Checked Then
                         'Out Call
-                        sDur += AdjustDuration(CType(DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime), Integer), dValue = dShow, IsLocalNumber(clog.Item(i).Number))
+                        nDur += AdjustDuration(CType(DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime), Integer), dValue = dShow, IsLocalNumber(clog.Item(i).Number))
                         ' dShow is updated for every outgoing call, zero-length ones included, so
                         ' the next call is compared with this call's date. It starts as the
                         ' default DateTime, so the first outgoing call never counts as the same
@@ -104,7 +104,7 @@ Public Class frmMain
                     ' they are not counted in iCallCount.
                     If (nCallType = 1 And chkIncoming.Checked) Or (nCallType = 0 And chkMissed.Checked) Then
                         'In Call
-                        sDur += DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime)
+                        nDur += DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime)
 
                     End If
 
@@ -113,7 +113,7 @@ Public Class frmMain
                 End If
             Next i
 
-            sCall = "Used " & SecToMin(sDur) & " minute(s) from " & CType(iCallCount, String) & " out call(s) in "
+            sCall = "Used " & SecToMin(nDur) & " minute(s) from " & CType(iCallCount, String) & " out call(s) in "
 
             ' Days used include today and days to go exclude it. From the 1st to the 31st, checked
             ' on the 10th, this gives 10 days used and 21 to go.
@@ -249,8 +249,8 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAbout.Click
-        Dim str1 As String = "Call Usage" & vbLf & "Version 0.7.1 Beta" & vbLf & "22 March 2005" & vbLf & "by mw"
-        MsgBox(str1, MsgBoxStyle.Information, "About")
+        Dim sAbout As String = "Call Usage" & vbLf & "Version 0.7.1 Beta" & vbLf & "22 March 2005" & vbLf & "by mw"
+        MsgBox(sAbout, MsgBoxStyle.Information, "About")
     End Sub
 
     ''' <summary>
