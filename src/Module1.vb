@@ -40,7 +40,7 @@ Module Module1
         Dim sDate As String = ""
         If iRecCount > 0 Then
             Dim zTime As DateTime = zCallLog.Item(0).StartTime.ToLocalTime()
-            sDate = Format(zTime.ToString, "")
+            sDate = zTime.ToString
         End If
 
         If iRecordCount = iRecCount And sLastCall = sDate Then

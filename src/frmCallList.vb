@@ -46,7 +46,6 @@ Public Class frmCallList
         Dim sName As String
         Dim lvlRcd As ListViewItem
         Dim zTime As DateTime
-        Dim zTmp As DateTime
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
@@ -67,8 +66,7 @@ Public Class frmCallList
             ' Skips an entry whose shown name, or number when unnamed, is already listed, so only
             ' its lowest-index occurrence is kept.
             If bNameExists(sName) = False Then
-                zTmp = zCallLog.Item(i).StartTime
-                zTime = zTmp.ToLocalTime()
+                zTime = zCallLog.Item(i).StartTime.ToLocalTime()
                 lvlRcd = New ListViewItem
                 lvlRcd.Text = Format(zTime, "d/M H:mm")
                 lvlRcd.SubItems.Add(sName)
@@ -80,7 +78,7 @@ Public Class frmCallList
                     Case CallType.Missed
                         lvlRcd.SubItems.Add("M")
                 End Select
-                lvlRcd.SubItems.Add(SecToMin(CInt(DateDiff(DateInterval.Second, zTime, zCallLog.Item(i).EndTime.ToLocalTime))))
+                lvlRcd.SubItems.Add(SecToMin(DateDiff(DateInterval.Second, zTime, zCallLog.Item(i).EndTime.ToLocalTime)))
                 lvlRcd.SubItems.Add(zCallLog.Item(i).Number)
                 lvlRcd.SubItems.Add(zCallLog.Item(i).NameType)
                 lvCallList.Items.Add(lvlRcd)
@@ -195,7 +193,7 @@ Public Class frmCallList
 
                         zPrevDate = zDate
 
-                        lvlRcd.SubItems.Add(SecToMin(CInt(DateDiff(DateInterval.Second, zTime, zCallLog.Item(i).EndTime.ToLocalTime))))
+                        lvlRcd.SubItems.Add(SecToMin(DateDiff(DateInterval.Second, zTime, zCallLog.Item(i).EndTime.ToLocalTime)))
                         lvlRcd.SubItems.Add(zCallLog.Item(i).Number)
                         lvlRcd.SubItems.Add(zCallLog.Item(i).NameType)
                         ' Inserting at the top puts the newest call first, although the loop runs

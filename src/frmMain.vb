@@ -67,16 +67,13 @@ Public Class frmMain
 
             'only retrieve data in the date range
 
-            Dim zList As DateTime
             ' The scan assumes index 0 is the newest call. If no entry is older than the From
             ' date, every entry is scanned; if entry 0 is already older, StartIndex is -1 and
             ' nothing is counted.
             StartIndex = clog.Count - 1
             EndIndex = 0
             For i = 0 To clog.Count - 1
-                zList = clog.Item(i).StartTime
-
-                If DateValue(zList.ToLocalTime) < DateValue(dtStartDate.Value) Then
+                If DateValue(clog.Item(i).StartTime.ToLocalTime) < DateValue(dtStartDate.Value) Then
                     StartIndex = i - 1
                     Exit For
                 End If
@@ -85,14 +82,13 @@ Public Class frmMain
             ' Walks from the oldest in-range entry toward index 0, so calls are seen in time
             ' order; AdjustDuration's same-day counting and dShow depend on this order.
             For i = StartIndex To EndIndex Step -1
-                zList = clog.Item(i).StartTime
-                dThisDate = zList.ToLocalTime
+                dThisDate = clog.Item(i).StartTime.ToLocalTime
                 dValue = DateValue(dThisDate)
                 If dValue <= DateValue(dtEndDate.Value) Then
-                    nCallType = CType(clog.Item(i).CallType, Integer)
+                    nCallType = clog.Item(i).CallType
                     If nCallType = 2 And chkOutgoing.Checked Then
                         'Out Call
-                        nDur += AdjustDuration(CType(DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime), Integer), dValue = dShow, IsLocalNumber(clog.Item(i).Number))
+                        nDur += AdjustDuration(DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime), dValue = dShow, IsLocalNumber(clog.Item(i).Number))
                         ' dShow is updated for every outgoing call, zero-length ones included, so
                         ' the next call is compared with this call's date. It starts as the
                         ' default DateTime, so the first outgoing call never counts as the same
@@ -113,7 +109,7 @@ Public Class frmMain
                 End If
             Next i
 
-            sCall = "Used " & SecToMin(nDur) & " minute(s) from " & CType(iCallCount, String) & " out call(s) in "
+            sCall = "Used " & SecToMin(nDur) & " minute(s) from " & iCallCount & " out call(s) in "
 
             ' Days used include today and days to go exclude it. From the 1st to the 31st, checked
             ' on the 10th, this gives 10 days used and 21 to go.
@@ -128,9 +124,9 @@ Public Class frmMain
             End If
 
             If chkOutgoing.Checked And cbbPlan.SelectedIndex = 1 Then
-                sCall = sCall & vbLf & "Not include " & SecToMin(iFreeMinutes) & " minute(s) from " & CType(iFreeCount, String) & " free call(s)"
+                sCall = sCall & vbLf & "Not include " & SecToMin(iFreeMinutes) & " minute(s) from " & iFreeCount & " free call(s)"
                 If dShow = DateValue(Today) Then
-                    sCall = sCall & vbLf & "You've made " & CType(iTodayCount, String) & " call(s) today"
+                    sCall = sCall & vbLf & "You've made " & iTodayCount & " call(s) today"
 
                     ' A count of 3, 7 and so on means the next local call today is the free fourth
                     ' one.
@@ -212,7 +208,6 @@ Public Class frmMain
     End Function
 
     Private Sub SaveRegistry()
-        Dim oReg As New Registry
         Dim oKey = CurrentUser.CreateSubKey("Software\CallUsage")
         ' Each value is stored as a string. ReadRegistry converts it back and falls back to its
         ' defaults when a value is missing.
@@ -224,11 +219,9 @@ Public Class frmMain
         oKey.SetValue("Missing", Format(chkMissed.Checked))
         oKey.SetValue("Plan", Format(cbbPlan.SelectedIndex))
         oKey.Close()
-        oReg = Nothing
     End Sub
 
     Private Sub ReadRegistry()
-        Dim oReg As New Registry
         Dim oKey = CurrentUser.CreateSubKey("Software\CallUsage")
         chkCalOnStart.Checked = CType(oKey.GetValue("CalOnStart", False), Boolean)
         dtStartDate.Value = CType(oKey.GetValue("StartDate", Today), DateTime)
@@ -241,7 +234,6 @@ Public Class frmMain
         oKey = LocalMachine.CreateSubKey("Platform")
         sDeviceName = CType(oKey.GetValue("Name", ""), String)
         oKey.Close()
-        oReg = Nothing
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
