@@ -25,8 +25,8 @@ Public Class frmCallList
         ' columns keep their designer widths.
         lvCallList.Columns(1).Width = Screen.PrimaryScreen.WorkingArea.Width - 157
 
-        ' iViewType 0 selects the usage view; any other value selects the history view.
-        If iViewType = 0 Then
+        ' ViewCallUsage selects the usage view; any other value selects the history view.
+        If iViewType = ViewCallUsage Then
             Me.Text = "Call Usage"
             ShowUsageList()
         Else
@@ -268,7 +268,7 @@ Public Class frmCallList
         ' on.
         If Not CallLogChanged() Then Return
 
-        If iViewType = 0 Then
+        If iViewType = ViewCallUsage Then
             ShowUsageList()
         Else
             ShowHistoryList()

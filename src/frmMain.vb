@@ -86,7 +86,7 @@ Public Class frmMain
                 dValue = DateValue(dThisDate)
                 If dValue <= DateValue(dtEndDate.Value) Then
                     nCallType = clog.Item(i).CallType
-                    If nCallType = 2 And chkOutgoing.Checked Then
+                    If nCallType = CallType.Outgoing And chkOutgoing.Checked Then
                         'Out Call
                         nDur += AdjustDuration(DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime), dValue = dShow, IsLocalNumber(clog.Item(i).Number))
                         ' dShow is updated for every outgoing call, zero-length ones included, so
@@ -98,7 +98,7 @@ Public Class frmMain
                     End If
                     ' Incoming and missed calls add their raw length. No plan rule applies and
                     ' they are not counted in iCallCount.
-                    If (nCallType = 1 And chkIncoming.Checked) Or (nCallType = 0 And chkMissed.Checked) Then
+                    If (nCallType = CallType.Incoming And chkIncoming.Checked) Or (nCallType = CallType.Missed And chkMissed.Checked) Then
                         'In Call
                         nDur += DateDiff(DateInterval.Second, dThisDate, clog.Item(i).EndTime.ToLocalTime)
 
@@ -246,12 +246,12 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' 0 copies the current range, filters and plan into the fields read by frmCallList. -1 keeps
-    ''' the values left from the last copy.
+    ''' ViewCallUsage copies the current range, filters and plan into the fields read by frmCallList.
+    ''' ViewCallHistory keeps the values left from the last copy.
     ''' </summary>
     Private Sub ViewCallList(ByVal bViewType As Integer)
-        If bViewType = 0 Then
-            'bViewType = 0, If bViewType = -1 then no need below
+        If bViewType = ViewCallUsage Then
+            'If bViewType = ViewCallHistory then no need below
             zFrom = DateValue(dtStartDate.Value)
             zTo = DateValue(dtEndDate.Value)
             zOutgoing = chkOutgoing.Checked
@@ -283,15 +283,15 @@ Public Class frmMain
 
     Private Sub ProcessKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         Select Case e.KeyValue
-            Case 200, 13 'Enter
+            Case 200, Keys.Enter
                 CheckBeforeCalculate()
-            Case 201, 37
+            Case 201, Keys.Left
                 Me.Hide()
                 Me.Show()
-            Case 40 'down button
-                ViewCallList(0)
-            Case 38
-                ViewCallList(-1)
+            Case Keys.Down
+                ViewCallList(ViewCallUsage)
+            Case Keys.Up
+                ViewCallList(ViewCallHistory)
         End Select
     End Sub
 
@@ -301,11 +301,11 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuCallUsage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCallUsage.Click
-        ViewCallList(0)
+        ViewCallList(ViewCallUsage)
     End Sub
 
     Private Sub mnuCallHistory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCallHistory.Click
-        ViewCallList(-1)
+        ViewCallList(ViewCallHistory)
     End Sub
 
     Private Sub mnuRecalculate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRecalculate.Click
